@@ -11,6 +11,9 @@ Public Class MainForm
 	Public Sub New()
 		MyBase.New()
 		InitializeComponent()
+		'	Report the reason when the session ends
+		AddHandler Microsoft.Win32.SystemEvents.SessionEnding, AddressOf Shutdown.OnShuttingdown
+		AddHandler Microsoft.Win32.SystemEvents.SessionEnded, AddressOf Shutdown.OnShutdown
 		'	Enable timed proccess
 		timerGo.Enabled = True
 	End Sub
