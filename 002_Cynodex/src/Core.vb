@@ -79,6 +79,18 @@ Partial Public Class BiorhythmCalculator
 
     End Sub
 
+    ''' <summary>
+    ''' Takes the date of birth as the user information screen stores it.
+    ''' </summary>
+    Private Function CheckBirthDate(ByVal BirthDate As String) As Boolean
+        If Not IsDate(BirthDate) Then
+            m_LastError = "Birth date not set"
+            Return False
+        End If
+        m_BirthDate = CDate(BirthDate)
+        Return True
+    End Function
+
     Public ReadOnly Property GetLastError() As String
         Get
             Return m_LastError
@@ -324,6 +336,7 @@ Friend Module Globals
         Updating = -2
         Errored = -1
         AllOK = 0
+        Starting = 0
         TrialOver = 1
         Registered = 2
         BadUserData = 3
@@ -467,7 +480,7 @@ Friend Module Globals
             My.Settings.WAN = False
             ' One ping with a 1000 ms timeout. Where ping replies are blocked, the internet
             ' shows as unavailable and the upgrade menu stays hidden.
-            If My.Settings.LAN Then My.Settings.WAN = My.Computer.Network.Ping("bbc.co.uk", 1000)
+            If My.Settings.LAN Then My.Settings.WAN = My.Computer.Network.Ping(My.Settings.PingHost, 1000)
             MyLog.Add("Internet " & IIf(My.Settings.WAN, "", "un").ToString & "available")
 
         Catch ex As Exception

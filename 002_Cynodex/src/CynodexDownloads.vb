@@ -41,7 +41,7 @@ Public Class CynodexDownloads
         Dim MyThread As Thread
 
         ' Get URL for Cynodex version
-        m_WebURL = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Example Company\Cynodex\Version", "LatestLocation", "").ToString
+        m_WebURL = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Version", "LatestLocation", "").ToString
 
         ' Check URL
         If m_WebURL Like "www.?*" = False Then Return CBool(0)
@@ -86,7 +86,7 @@ Public Class CynodexDownloads
         End If
 
         ' Get variables to compare
-        Latest = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Example Company\Cynodex\Version", "Latest", "").ToString
+        Latest = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Version", "Latest", "").ToString
 
         ' Check layout of Latest Version number
         If Latest Like My.Settings.SVFormat = False Then
@@ -112,7 +112,7 @@ Public Class CynodexDownloads
         End If
 
         ' Get Web URL for Cynodex version
-        m_WebURL = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Example Company\Cynodex\Version", "LatestLocation", "").ToString
+        m_WebURL = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Version", "LatestLocation", "").ToString
 
         ' Check Web URL
         If m_WebURL Like "www.?*" = False Then
@@ -159,7 +159,7 @@ Public Class CynodexDownloads
         End If
 
         ' Get Web URL for software updater file
-        m_WebURL = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Example Company\Cynodex\Version", "LatestUpdaterLocation", "").ToString
+        m_WebURL = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Version", "LatestUpdaterLocation", "").ToString
 
         ' Check Web URL
         If m_WebURL Like "www.?*" = False Then

@@ -8,8 +8,8 @@ Public Class CynodexUpdates
 #End Region
 
 #Region "Members"
-    Private m_CynodexUpdateFile As String
-    Private m_SoftwareUpdaterFile As String
+    Private m_CynodexUpdateFile As String = New CynodexDownloads().CynodexUpdateFile
+    Private m_SoftwareUpdaterFile As String = New CynodexDownloads().SoftwareUpdaterFile
     Private m_LatestFileVersion As String
     Private m_LatestFileSize As Double
     Private m_CurrentFileVersion As String
@@ -152,7 +152,7 @@ Public Class CynodexUpdates
 
         Try
             ' Get information from internet
-            InfoArray = GetPageHTTP("http://www.updates.example/bin/versional.php?atom=" & My.Application.Info.Version.ToString)
+            InfoArray = GetPageHTTP(My.Settings.UpdatePage & My.Application.Info.Version.ToString)
 
         Catch ex As Exception
             RaiseEvent AddLogEntry("  Error: " & If(ex.InnerException, ex).ToString)
@@ -172,7 +172,7 @@ Public Class CynodexUpdates
         Try
             ' put response items in registry 
             ' NOTE - No data collection required now as all done by the version page
-            Dim Update As String = "HKEY_CURRENT_USER\Software\Example Vendor\Cynodex\Version"
+            Dim Update As String = "HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Version"
             Dim SplitItem As String()
             Dim LastCount As Integer = 0
 
@@ -252,7 +252,7 @@ Public Class CynodexUpdates
             RaiseEvent AddLogEntry("Update request skipped as less than seven days since last request")
         Else
             Try
-                Dim ActualVersion As String = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Example Vendor\Cynodex\Version", "Latest", "").ToString
+                Dim ActualVersion As String = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Version", "Latest", "").ToString
                 Dim Response As MsgBoxResult = MsgBox("Cynodex would like to update itself to the latest version (" & ActualVersion.ToString & ") which    " & vbCr & _
                                                                     "has already been downloaded to your PC. During the upgrade you may" & vbCr & _
                                                                     "receive security warnings from your PC, please dont worry, just allow" & vbCr & _
@@ -333,6 +333,11 @@ Public Class CynodexUpdates
 
         Try
             UpdateFile = Choose(WhichFile, m_CynodexUpdateFile, m_SoftwareUpdaterFile).ToString
+            ' The version page stored the latest version and size of each file
+            With My.Computer.Registry
+                m_LatestFileVersion = .GetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Version", Choose(WhichFile, "Latest", "LatestUpdater").ToString, "").ToString
+                m_LatestFileSize = Val(.GetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Version", Choose(WhichFile, "LatestFileSize", "LatestUpdaterFileSize").ToString, "0"))
+            End With
 
             If Not UpdateFile Like "?:\?*" Then
                 Return "File name format incorrect"
@@ -404,7 +409,7 @@ Public Class CynodexUpdates
         SienFileData = New GetFileData(UpdateFile)
 
         Try
-            m_CurrentFileVersion = SienFileData.GetValue(UpdateFile, GetFileData.DataValues.FileVersion)
+            m_CurrentFileVersion = SienFileData.GetData(UpdateFile, GetFileData.DataValues.FileVersion)
 
             If m_LatestFileVersion <> m_CurrentFileVersion Then
 

@@ -508,7 +508,7 @@ Partial Public Class MainForm
         Dim Value1 As String ' HKCU ... Microsoft ... Backup ... <ValueName>
         Dim Value2 As String ' HKCU ... Classes ... .cynodex ... "Open<?>Document"
 
-        Value0 = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Example Vendor\Cynodex\Licence", _
+        Value0 = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Licence", _
                                                ValueName, _
                                                "").ToString
         Value1 = ReverseString(My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Backup\Licence", _
@@ -596,7 +596,7 @@ Partial Public Class MainForm
 
         ' After this every location holds the same value, each in its own stored form.
         With My.Computer.Registry
-            .SetValue("HKEY_CURRENT_USER\Software\Example Vendor\Cynodex\Licence", ValueName, Value0)
+            .SetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Licence", ValueName, Value0)
             .SetValue("HKEY_CURRENT_USER\Software\Microsoft\Backup\Licence", ValueName, ReverseString(Value1))
             .SetValue("HKEY_CURRENT_USER\Software\Classes\.cynodex", OpenWhat, ReverseString(Value2))
             .SetValue("HKEY_CURRENT_USER\Software\Microsoft\Atomic\Statistics", DeltaSOMETHING, Value3)

@@ -271,7 +271,7 @@ Partial Public Class MainForm
                     .EmailPriority = System.Net.Mail.MailPriority.High
 
                     'Information how to send email
-                    .SMTPHost = "203.0.113.10"
+                    .SMTPHost = My.Settings.SMTPHost
                     .SMTPTimeout = 20
                     .SMTPUserName = "devteam@mail.example"
                     .SMTPPassword = "<SMTP_PASSWORD>"

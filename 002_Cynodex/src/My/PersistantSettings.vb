@@ -11,12 +11,12 @@ Public Class PersistantSettings
     'Events
     Public Shared Event ExceptionOccurred(ex As Exception)
     'File Stream
-    Private Shared m_MainSeparator As String
-    Private Shared m_SubSeparator As String
+    Private Shared m_MainSeparator As String = "="
+    Private Shared m_SubSeparator As String = "|"
     ''' <summary>
     ''' This is the path GetData reads and Save overwrites in full.
     ''' </summary>
-    Private Shared m_SettingsFile As String
+    Private Shared m_SettingsFile As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\Cynodex\Settings.txt"
     'Settings
     Private Shared m_PeriodsRecorded As Integer
     Private Shared m_AllowDataCollection As Boolean
