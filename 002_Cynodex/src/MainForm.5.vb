@@ -69,7 +69,8 @@ Partial Public Class MainForm
         timerDoErrorMessages.Enabled = My.PersistantSettings.AllowErrorReporting AndAlso _
                                        Directory.GetFiles(My.Settings.MyErrorFolder, "*.err").Length > 0
 
-        ' First screen
+        ' First screen, from no screen at all
+        m_CurrentFormStyle = MainFormStyles.Uninitialised
         If MyStatus = ApplicationStatus.TrialOver Then
             SetForm(MainFormStyles.Registration)
         ElseIf Not My.PersistantSettings.DisclaimerRead Then

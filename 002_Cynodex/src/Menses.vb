@@ -294,8 +294,8 @@ Public Class Menses
             If IO.File.Exists(My.Settings.MyBackUpDataFile) Then
                 FileSystem.Kill(My.Settings.MyBackUpDataFile)
                 Threading.Thread.Sleep(1000)
-                IO.File.Copy(My.Settings.MyDataFile, My.Settings.MyBackUpDataFile)
             End If
+            IO.File.Copy(My.Settings.MyDataFile, My.Settings.MyBackUpDataFile)
         End Try
     End Function
 
