@@ -49,7 +49,7 @@ Partial Public Class MainForm
         ' Import period data kept in the old format
         Dim OldDataFile As String = My.Settings.MyDataFolder & "\MyMenses.dat"
         If File.Exists(OldDataFile) Then
-            Menses.DeserialiseMe(My.Settings.MyDataFile)
+            If File.Exists(My.Settings.MyDataFile) Then Menses.DeserialiseMe(My.Settings.MyDataFile)
             If Globals.MyMenses Is Nothing Then Globals.MyMenses = New Menses(My.Settings.MyDataFile)
             MyLog.Add("Importing old period data from " & OldDataFile)
             Globals.MyMenses.AddOldData(OldDataFile)
