@@ -4,7 +4,8 @@
 Usage: update_server.py PORT FOLDER CYNODEX_VERSION UPDATER_VERSION
   Serves on 127.0.0.1:PORT (0 = any free port; the first line printed names it):
   /bin/versional.php?atom=V  the version page the program reads: between the first two "*",
-                             items "Name@Value" joined by "#", computed from the real files;
+                             items "Name@Value" joined by "#", computed from the real files
+                             (UserCount counts the version checks served so far);
   /bin/Cynodex.exe, /bin/SoftwareUpdater.exe  the files themselves, from FOLDER.
 It also answers requests in proxy form ("GET http://host/path"), so with http_proxy pointing
 here the download locations "www.localhost:PORT/bin/..." reach this server without DNS;
@@ -14,7 +15,7 @@ import os
 import sys
 import threading
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
-from urllib.parse import urlsplit, parse_qs
+from urllib.parse import urlsplit
 
 FILES = ("Cynodex.exe", "SoftwareUpdater.exe")
 
@@ -26,10 +27,9 @@ class Handler(BaseHTTPRequestHandler):
         url = urlsplit(self.path)           # works for "/p?q" and "http://host/p?q" alike
         srv = self.server
         if url.path == "/bin/versional.php":
-            atom = parse_qs(url.query).get("atom", [""])[0]
-            with srv.lock:
-                srv.requests.append((self.client_address[0], atom))
-                users = len(srv.requests)
+            with srv.lock:                  # each check is one more user served
+                srv.users += 1
+                users = srv.users
             body = self.version_page(users).encode("ascii")
             ctype = "text/html; charset=us-ascii"
         elif url.path.startswith("/bin/") and url.path[5:] in FILES:
@@ -74,7 +74,7 @@ def main(argv):
             sys.exit("missing %s in %s" % (name, folder))
     srv = ThreadingHTTPServer(("127.0.0.1", port), Handler)
     srv.folder, srv.versions = os.path.abspath(folder), versions
-    srv.requests, srv.lock = [], threading.Lock()
+    srv.users, srv.lock = 0, threading.Lock()
     print("serving on http://127.0.0.1:%d/" % srv.server_address[1], flush=True)
     try:
         srv.serve_forever()

@@ -137,7 +137,9 @@ Public Class MainForm
 		If e.Cancel = False Then
 			Try
 				If File.Exists(m_OldExeFile) = True Then
-					Process.Start(m_OldExeFile)
+					' Started by a path with the system's own separator: under Mono the backslash one
+					' would give the program the parent folder as its base, where its libraries are not.
+					Process.Start(Path.Combine(My.Application.Info.DirectoryPath, "Cynodex.exe"))
 				End If
 			Catch ex As Exception
 				MsgBox("Unable to auto-start Cynodex, please restart manually." & vbCr & vbCr & "Thank you.", MsgBoxStyle.Information, "Unknown Problem")
