@@ -40,9 +40,12 @@ Public Class ThreadEmail
         Dim MailThread As New Thread(AddressOf SendNow)
         MailThread.IsBackground = True
         MailThread.Start()
-        If Not MailThread.Join(SMTPTimeout * 1000) Then
-            m_Error = New TimeoutException("No answer from " & SMTPHost & " within " & SMTPTimeout.ToString & " seconds")
-        End If
+        Try
+            ' Thrown here, so that the error report has the method and stack of the timeout
+            If Not MailThread.Join(SMTPTimeout * 1000) Then Throw New TimeoutException("No answer from " & SMTPHost & " within " & SMTPTimeout.ToString & " seconds")
+        Catch ex As TimeoutException
+            m_Error = ex
+        End Try
         If Not m_Error Is Nothing Then RaiseEvent ErrorOccurred(m_Error)
         Return m_Sent AndAlso m_Error Is Nothing
     End Function
