@@ -76,6 +76,7 @@ Public Class Menses
 
             m_Periods(WhichPeriod).FirstBloodDay = StartBlood
             m_Periods(WhichPeriod).LastBloodDay = EndBlood
+            m_Periods.Sort(AddressOf SortByDate)
             SaveChanges()
 
         Catch ex As Exception When LogException(ex)
