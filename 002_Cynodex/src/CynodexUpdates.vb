@@ -128,8 +128,8 @@ Public Class CynodexUpdates
         Try
             Dim updthrd As New System.Threading.Thread(AddressOf GetUpdateInformation)
             updthrd.Start()
-            ' wait a maximum of 3 seconds on an unresponsive thread
-            m_Result = updthrd.Join(3000)
+            ' wait a maximum of 3 seconds on an unresponsive thread; the thread's own result counts too
+            m_Result = updthrd.Join(3000) AndAlso m_Result
             RaiseEvent AddLogEntry("Update check" & CStr(IIf(m_Result, " completed successfully", " could not be completed (unknown problem)")))
 
         Catch ex As Exception
