@@ -103,6 +103,7 @@ Friend Module CynodexRun
 End Module
 
 ' Each run starts a program with windows: one at a time, so each finds its own.
+<Collection("Cynodex")>
 Public Class CynodexRunTests
 	' C1: from an empty HOME the first screen is the Disclaimer; the data folders, settings file,
 	' log and the ID's four registry copies are written, and the next start keeps the ID.

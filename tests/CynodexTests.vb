@@ -9,6 +9,7 @@ Imports PS = Cynodex.My.PersistantSettings
 ''' the hosts are set here to this machine. One class: the tests share the program's globals and
 ''' so run one at a time.
 ''' </summary>
+<Collection("Cynodex")>
 Public Class CynodexTests
 	Private Shared ReadOnly S As Cynodex.My.MySettings = Cynodex.My.MySettings.Default
 	Private Shared ReadOnly Logs As String = S.MyDataFolder & "\Logs"

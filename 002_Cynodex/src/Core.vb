@@ -393,8 +393,14 @@ Friend Module Globals
         If Not IDValue Like My.Settings.IDFormat Then Exit Sub
         If Not LicenceValue Like My.Settings.LKorUCFormat Then Exit Sub
 
-        Dim VendorsDate As Date = MTrim(LicenceValue)
-        TodaysDate = MTrim(UnlockValue)
+        Dim VendorsDate As Date
+        Try
+            VendorsDate = MTrim(LicenceValue)
+            TodaysDate = MTrim(UnlockValue)
+        Catch ex As ArgumentOutOfRangeException
+            ' A code that gives no date leaves the status as it is
+            Exit Sub
+        End Try
 
         If Not IsDate(VendorsDate) Then Exit Sub
         If Not IsDate(TodaysDate) Then Exit Sub
