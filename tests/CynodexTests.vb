@@ -218,6 +218,22 @@ Public Class CynodexTests
 		Assert.Equal({"1st Dec 2020 - 4th Dec 2020", "5th Jan 2021 - 9th Jan 2021"}, Globals.MyMenses.GetPeriodList())
 	End Sub
 
+	' C7, C8: for 28-day cycles of 5 days, the next periods come a cycle after the last start (one
+	' on the grid's first cell too) and the fertile days exactly a cycle apart.
+	<Fact>
+	Public Sub PredictionsFollowTheCycle()
+		Dim m As New Menses(S.MyDataFile)
+		Globals.MyMenses = m
+		m.AddPeriod(#11/2/2026#, #11/6/2026#)
+		m.AddPeriod(#11/30/2026#, #12/4/2026#)
+		Dim shaded = Function(month As Date, kind As Menses.PredictionTypes) String.Join(" ",
+			m.GetCalendarData(month, kind).Where(Function(c) c(11) = "Y"c).Select(Function(c) c.Substring(0, 5)))
+		Assert.Equal("28/12 29/12 30/12 31/12 01/01", shaded(#12/1/2026#, Menses.PredictionTypes.Periods))
+		Assert.Equal("28/12 29/12 30/12 31/12 01/01 25/01 26/01 27/01 28/01 29/01", shaded(#1/1/2027#, Menses.PredictionTypes.Periods))
+		Assert.Equal("12/12 13/12 09/01 10/01", shaded(#12/1/2026#, Menses.PredictionTypes.Fertility))
+		Assert.Equal("09/01 10/01 06/02 07/02", shaded(#1/1/2027#, Menses.PredictionTypes.Fertility))
+	End Sub
+
 	' C16: the daily check reads the version page into the registry and the settings.
 	<Fact>
 	Public Sub UpdateCheckStoresTheVersionPage()

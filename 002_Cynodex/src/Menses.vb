@@ -335,7 +335,7 @@ Public Class Menses
             MyBloodStart = m_Periods(X).FirstBloodDay
             With (m_Periods(X - 1))
                 Bleed = DateDiff(DateInterval.Day, .FirstBloodDay, .LastBloodDay) + 1
-                Dry = DateDiff(DateInterval.Day, .LastBloodDay, MyBloodStart)
+                Dry = DateDiff(DateInterval.Day, .LastBloodDay, MyBloodStart) - 1
             End With
             Total = Bleed + Dry
 
@@ -408,7 +408,7 @@ Public Class Menses
         Dim X As Integer
         Dim DateToCheck As Date
 
-        TotalDaysToAdd = AverageDryDuration
+        TotalDaysToAdd = AveragePeriodCycle
         StartPeriodDays = DateAdd(DateInterval.Day, TotalDaysToAdd, LastPeriod)
         If (StartPeriodDays > EndDate) Then Return Nothing
 
@@ -424,8 +424,8 @@ Public Class Menses
             End If
         End If
 
-        Do Until (StartPeriodDays > StartDate)
-            TotalDaysToAdd += AverageDryDuration
+        Do Until (StartPeriodDays >= StartDate)
+            TotalDaysToAdd += AveragePeriodCycle
             StartPeriodDays = DateAdd(DateInterval.Day, TotalDaysToAdd, LastPeriod)
         Loop
 
@@ -434,7 +434,7 @@ Public Class Menses
                 DateToCheck = DateAdd(DateInterval.Day, X, StartPeriodDays)
                 If (DateToCheck <= EndDate) Then PredictionList.Add(DateToCheck)
             Next X
-            TotalDaysToAdd += AverageDryDuration
+            TotalDaysToAdd += AveragePeriodCycle
             StartPeriodDays = DateAdd(DateInterval.Day, TotalDaysToAdd, LastPeriod)
         Loop Until (StartPeriodDays > EndDate)
 
