@@ -13,7 +13,7 @@ Public Class Log
 #End Region
 
 #Region "Members"
-    Private m_LogFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\Cynodex\Logs"
+    Private m_LogFolder As String = My.Settings.MyDataFolder & "\Logs"
     Private m_Lock As New Object
 #End Region
 

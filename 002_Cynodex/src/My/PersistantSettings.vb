@@ -16,7 +16,7 @@ Public Class PersistantSettings
     ''' <summary>
     ''' This is the path GetData reads and Save overwrites in full.
     ''' </summary>
-    Private Shared m_SettingsFile As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\Cynodex\Settings.txt"
+    Private Shared m_SettingsFile As String = My.Settings.MyDataFolder & "\Settings.txt"
     'Settings
     Private Shared m_PeriodsRecorded As Integer
     Private Shared m_AllowDataCollection As Boolean
