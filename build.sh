@@ -11,28 +11,16 @@ gcc -shared -fPIC -o bin/libkernel32.so stubs/kernel32.c
 # Test mode: the tests run as the programs' users run them (Xvfb display, en-GB, backslash paths
 # mapped), with HOME a fresh folder so that no earlier data, log or registry (~/.mono) is read.
 dotnet build tests/Tests.vbproj -nologo -v q
-# The data report's preview and printing need a printer (without one Mono's print preview hangs):
-# cupsd with the cups-pdf printer PDF as the default, started here when it is not running yet and
-# stopped again after the tests.
-cups=""
-if command -v cupsd >/dev/null; then
-	if ! lpstat -r 2>/dev/null | grep -q "is running"; then
-		cupsd -f & cups=$!
-		for _ in $(seq 50); do lpstat -r 2>/dev/null | grep -q "is running" && break; sleep 0.2; done
-	fi
-	lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd
-	lpstat -d 2>/dev/null | grep -q "destination: PDF" || lpadmin -d PDF
-fi
+# The data report's preview and printing need a printer, started here when not yet running.
+source stubs/printer.sh
+start_printer || true
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 home="$(mktemp -d)"
 xml="$home/results.xml"
 rc=0
 HOME="$home" LANG=en_GB.UTF-8 MONO_IOMAP=all xvfb-run -a \
 	mono "$runner" tests/bin/Debug/net48/Tests.dll -noappdomain -xml "$xml" || rc=$?
-if [ -n "$cups" ]; then
-	for _ in $(seq 60); do [ -z "$(lpstat -o 2>/dev/null)" ] && break; sleep 1; done
-	kill "$cups"
-fi
+stop_printer
 count() { grep -o -m1 "<assembly [^>]* $1=\"[0-9]*\"" "$xml" 2>/dev/null | grep -o '[0-9]*"$' | tr -d '"' || echo 0; }
 passed=$(count passed); failed=$(( $(count failed) + $(count errors) ))
 [ "$rc" = 0 ] || echo "the test runner exited with $rc" >&2

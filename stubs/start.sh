@@ -17,6 +17,7 @@ BIN="$MAIN/bin"
 LOGS="${STUB_LOGS:-$BIN/stub-logs}"
 UPDATE_DIR="${UPDATE_DIR:-$BIN}"
 say() { echo "start.sh: $*" >&2; }
+source "$STUBS/printer.sh"
 
 # Build when the program or a stand-in library is missing.
 if [ ! -f "$BIN/Cynodex.exe" ] || [ ! -f "$BIN/libUser32.so" ] || [ ! -f "$BIN/libkernel32.so" ]; then
@@ -25,7 +26,6 @@ fi
 mkdir -p "$LOGS"
 
 STARTED=()          # pids of the stand-ins this script started
-CUPSD=""
 SID_FILE="$LOGS/program.sid"
 rm -f "$SID_FILE"
 cleanup() {
@@ -34,10 +34,7 @@ cleanup() {
         kill -TERM -- "-$(cat "$SID_FILE")" 2>/dev/null     # the program's own session
     fi
     for pid in "${STARTED[@]}"; do kill "$pid" 2>/dev/null; done
-    if [ -n "$CUPSD" ]; then
-        for _ in $(seq 60); do [ -z "$(lpstat -o 2>/dev/null)" ] && break; sleep 1; done
-        kill "$CUPSD" 2>/dev/null
-    fi
+    stop_printer
     wait 2>/dev/null
 }
 trap cleanup EXIT
@@ -77,20 +74,11 @@ else
 fi
 
 # 3. Printer: cupsd and the cups-pdf queue "PDF" as the default.
-if command -v cupsd >/dev/null; then
-    if ! lpstat -r 2>/dev/null | grep -q "is running"; then
-        cupsd -f & CUPSD=$!
-        for _ in $(seq 50); do lpstat -r 2>/dev/null | grep -q "is running" && break; sleep 0.2; done
-    fi
-    if ! lpstat -p PDF >/dev/null 2>&1; then
-        lpadmin -p PDF -v cups-pdf:/ -E -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null ||
-            say "could not add the PDF printer (is printer-driver-cups-pdf installed?)"
-    fi
-    lpstat -d 2>/dev/null | grep -q "destination: PDF" || lpadmin -d PDF 2>/dev/null
+if start_printer; then
     # cups-pdf writes to the PDF folder in the printing user's home from the password file
     say "printer       PDF (cups-pdf), files in $(getent passwd "$(id -un)" | cut -d: -f6)/PDF (not \$HOME)"
 else
-    say "printer       cupsd missing: install cups printer-driver-cups-pdf (print preview hangs without a printer)"
+    say "printer       missing: install cups printer-driver-cups-pdf (print preview hangs without a printer)"
 fi
 
 # 4. The program's settings: this machine instead of the outside hosts (idempotent).
