@@ -24,13 +24,7 @@ Friend Module CynodexRun
 	End Function
 
 	Friend Function Start(dir As String) As Process
-		Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(dir, "app", "Cynodex.exe") & """") With {
-			.UseShellExecute = False, .WorkingDirectory = Path.Combine(dir, "app")}
-		psi.EnvironmentVariables("HOME") = Path.Combine(dir, "home")
-		psi.EnvironmentVariables("LANG") = "en_GB.UTF-8"
-		psi.EnvironmentVariables("MONO_IOMAP") = "all"
-		' Cynodex and its updater are single-instance through the temp folder: one of their own.
-		psi.EnvironmentVariables("TMPDIR") = dir
+		Dim psi = UpdaterRun.MonoRun(Path.Combine(dir, "app", "Cynodex.exe"), dir)
 		For Each v In {"http_proxy", "https_proxy", "HTTP_PROXY", "HTTPS_PROXY"}
 			psi.EnvironmentVariables.Remove(v)
 		Next

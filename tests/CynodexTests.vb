@@ -20,10 +20,7 @@ Public Class CynodexTests
 		For Each f In {S.MyDataFolder, S.MyBackUpFolder, S.MyErrorFolder}
 			Directory.CreateDirectory(f)
 		Next
-		S("PingHost") = "127.0.0.1"
-		S("SMTPHost") = "127.0.0.1"
-		S("UpdatePage") = "http://127.0.0.1:1/bin/versional.php?atom="
-		Net.WebRequest.DefaultWebProxy = Nothing
+		Screen.PointAtThisMachine()
 	End Sub
 
 	''' <summary>An empty log folder holding old logs of the given days (yyyyMMdd), each one line.</summary>

@@ -17,11 +17,7 @@ Friend Module Screen
 
 	Private Sub Start()
 		If Pump IsNot Nothing Then Return
-		' No outside host: ping, update page and mail all point at this machine.
-		Cynodex.My.MySettings.Default("PingHost") = "127.0.0.1"
-		Cynodex.My.MySettings.Default("UpdatePage") = "http://127.0.0.1:9/versional.php?atom="
-		Cynodex.My.MySettings.Default("SMTPHost") = "127.0.0.1"
-		Net.WebRequest.DefaultWebProxy = Nothing
+		PointAtThisMachine()
 		Dim ready As New ManualResetEvent(False)
 		Dim t As New Thread(Sub()
 								Application.SetUnhandledExceptionMode(UnhandledExceptionMode.CatchException)
@@ -34,6 +30,18 @@ Friend Module Screen
 		t.SetApartmentState(ApartmentState.STA)
 		t.Start()
 		ready.WaitOne()
+	End Sub
+
+	''' <summary>
+	''' No outside host: ping, update page (nothing listens on port 1) and mail all point at this
+	''' machine, as stubs/start.sh points the program's settings file.
+	''' </summary>
+	Friend Sub PointAtThisMachine()
+		Dim S = Cynodex.My.MySettings.Default
+		S("PingHost") = "127.0.0.1"
+		S("SMTPHost") = "127.0.0.1"
+		S("UpdatePage") = "http://127.0.0.1:1/bin/versional.php?atom="
+		Net.WebRequest.DefaultWebProxy = Nothing
 	End Sub
 
 	''' <summary>Runs f on the program's thread; fails after ms, closing any window left open.</summary>

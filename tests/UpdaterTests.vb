@@ -58,15 +58,8 @@ Friend Module UpdaterRun
 			File.WriteAllText(Path.Combine(dir, "upd", "Cynodex.old"), "stale")
 			File.WriteAllText(Path.Combine(dir, "home", "Cynodex", "MyUpdateLog.txt"), "stale" & vbLf)
 		End If
-		Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(dir, "SoftwareUpdater.exe") & """") With {
-			.UseShellExecute = False, .WorkingDirectory = dir}
-		psi.EnvironmentVariables("HOME") = Path.Combine(dir, "home")
-		psi.EnvironmentVariables("LANG") = "en_GB.UTF-8"
-		psi.EnvironmentVariables("MONO_IOMAP") = "all"
-		' The updater is single-instance through a pipe in the temp folder: a run of its own there
-		' keeps the two cases, run side by side, from handing over to each other.
-		psi.EnvironmentVariables("TMPDIR") = dir
-		Using p = Process.Start(psi)
+		' The temp folder of its own keeps the two cases, run side by side, from handing over to each other.
+		Using p = Process.Start(MonoRun(Path.Combine(dir, "SoftwareUpdater.exe"), dir))
 			If Not p.WaitForExit(60000) Then
 				p.Kill()
 				Assert.Fail("the updater did not end within 60 s")
@@ -78,6 +71,21 @@ Friend Module UpdaterRun
 			waited += 250
 		Loop
 		Return dir
+	End Function
+
+	''' <summary>
+	''' A mono run of exe from its own folder as its users run it (en-GB, backslash paths mapped),
+	''' with HOME dir/home and dir as its temp folder: both programs are single-instance through a
+	''' pipe there, so a run of its own finds no other.
+	''' </summary>
+	Friend Function MonoRun(exe As String, dir As String) As ProcessStartInfo
+		Dim psi As New ProcessStartInfo("mono", """" & exe & """") With {
+			.UseShellExecute = False, .WorkingDirectory = Path.GetDirectoryName(exe)}
+		psi.EnvironmentVariables("HOME") = Path.Combine(dir, "home")
+		psi.EnvironmentVariables("LANG") = "en_GB.UTF-8"
+		psi.EnvironmentVariables("MONO_IOMAP") = "all"
+		psi.EnvironmentVariables("TMPDIR") = dir
+		Return psi
 	End Function
 
 	''' <summary>The log's entries without their "dd/MM/yy HH:mm:ss  " stamps.</summary>
