@@ -216,19 +216,30 @@ Public Class CynodexTests
 	End Sub
 
 	' C7, C8: for 28-day cycles of 5 days, the next periods come a cycle after the last start (one
-	' on the grid's first cell too) and the fertile days exactly a cycle apart.
+	' on the grid's first cell too) and the fertile days exactly a cycle apart; a prediction that
+	' begins before the grid's first cell still shows its later days on it.
 	<Fact>
 	Public Sub PredictionsFollowTheCycle()
-		Dim m As New Menses(S.MyDataFile)
-		Globals.MyMenses = m
-		m.AddPeriod(#11/2/2026#, #11/6/2026#)
-		m.AddPeriod(#11/30/2026#, #12/4/2026#)
+		Dim m As Menses = Nothing
+		Dim record = Sub(first As Date, second As Date)
+			m = New Menses(S.MyDataFile)
+			Globals.MyMenses = m
+			m.AddPeriod(first, first.AddDays(4))
+			m.AddPeriod(second, second.AddDays(4))
+		End Sub
+		record(#11/2/2026#, #11/30/2026#)
 		Dim shaded = Function(month As Date, kind As Menses.PredictionTypes) String.Join(" ",
 			m.GetCalendarData(month, kind).Where(Function(c) c(11) = "Y"c).Select(Function(c) c.Substring(0, 5)))
 		Assert.Equal("28/12 29/12 30/12 31/12 01/01", shaded(#12/1/2026#, Menses.PredictionTypes.Periods))
 		Assert.Equal("28/12 29/12 30/12 31/12 01/01 25/01 26/01 27/01 28/01 29/01", shaded(#1/1/2027#, Menses.PredictionTypes.Periods))
 		Assert.Equal("12/12 13/12 09/01 10/01", shaded(#12/1/2026#, Menses.PredictionTypes.Fertility))
 		Assert.Equal("09/01 10/01 06/02 07/02", shaded(#1/1/2027#, Menses.PredictionTypes.Fertility))
+		record(#11/7/2026#, #12/5/2026#)
+		Assert.Equal("01/02 02/02 03/02 27/02 28/02 01/03 02/03 03/03", shaded(#2/1/2027#, Menses.PredictionTypes.Periods))
+		Assert.Equal("01/03 02/03 03/03 27/03 28/03 29/03 30/03 31/03", shaded(#3/1/2027#, Menses.PredictionTypes.Periods))
+		record(#10/27/2026#, #11/24/2026#)
+		Assert.Equal("01/02 28/02 01/03", shaded(#2/1/2027#, Menses.PredictionTypes.Fertility))
+		Assert.Equal("01/03 28/03 29/03", shaded(#3/1/2027#, Menses.PredictionTypes.Fertility))
 	End Sub
 
 	' C16: the daily check reads the version page into the registry and the settings.

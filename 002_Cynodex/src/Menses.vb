@@ -424,7 +424,7 @@ Public Class Menses
             End If
         End If
 
-        Do Until (StartPeriodDays >= StartDate)
+        Do Until (DateAdd(DateInterval.Day, NumOfFertilePeriodDays - 1, StartPeriodDays) >= StartDate)
             TotalDaysToAdd += AveragePeriodCycle
             StartPeriodDays = DateAdd(DateInterval.Day, TotalDaysToAdd, LastPeriod)
         Loop
@@ -457,7 +457,7 @@ Public Class Menses
         TotalDaysToAdd = AverageDryDuration - 15
         StartPeriodDays = DateAdd(DateInterval.Day, TotalDaysToAdd, LastPeriod)
 
-        Do While (DateAdd(DateInterval.Day, TotalDaysToAdd, LastPeriod) < StartDate)
+        Do While (DateAdd(DateInterval.Day, TotalDaysToAdd + 1, LastPeriod) < StartDate)
             TotalDaysToAdd += AverageBleedDuration
             TotalDaysToAdd += AverageDryDuration
             StartPeriodDays = DateAdd(DateInterval.Day, TotalDaysToAdd, LastPeriod)
