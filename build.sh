@@ -18,7 +18,7 @@ runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tool
 home="$(mktemp -d)"
 xml="$home/results.xml"
 rc=0
-HOME="$home" LANG=en_GB.UTF-8 MONO_IOMAP=all xvfb-run -a \
+HOME="$home" LANG=en_GB.UTF-8 MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" \
 	mono "$runner" tests/bin/Debug/net48/Tests.dll -noappdomain -xml "$xml" || rc=$?
 stop_printer
 count() { grep -o -m1 "<assembly [^>]* $1=\"[0-9]*\"" "$xml" 2>/dev/null | grep -o '[0-9]*"$' | tr -d '"' || echo 0; }

@@ -109,6 +109,6 @@ say "browser       stubs/xdg-open, URLs logged to $XDG_OPEN_LOG"
 if [ -n "${DISPLAY:-}" ]; then
     setsid -w bash -c "$RUNNER" &
 else
-    xvfb-run -a setsid -w bash -c "$RUNNER" &
+    xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" setsid -w bash -c "$RUNNER" &
 fi
 wait $!         # (in the background, so that Ctrl-C reaches the trap at once)
