@@ -40,9 +40,10 @@ Friend Module UpdaterRun
 
 	''' <summary>
 	''' Runs the updater in a fresh folder and returns that folder once the updater has ended and
-	''' the Cynodex.exe it restarted has written its marker (dir/started.txt).
+	''' the Cynodex.exe it restarted has written its marker (dir/started.txt). onceMoved, given,
+	''' runs on dir as soon as the updater has moved the installed Cynodex.exe aside.
 	''' </summary>
-	Friend Function Run(withUpdate As Boolean) As String
+	Friend Function Run(withUpdate As Boolean, Optional onceMoved As Action(Of String) = Nothing) As String
 		Dim dir = Path.Combine(Path.GetTempPath(), "updtest-" & Guid.NewGuid().ToString("N"))
 		Directory.CreateDirectory(Path.Combine(dir, "home", "Cynodex"))
 		Directory.CreateDirectory(Path.Combine(dir, "upd"))
@@ -60,6 +61,12 @@ Friend Module UpdaterRun
 		End If
 		' The temp folder of its own keeps the two cases, run side by side, from handing over to each other.
 		Using p = Process.Start(MonoRun(Path.Combine(dir, "SoftwareUpdater.exe"), dir))
+			If onceMoved IsNot Nothing Then
+				Do While File.Exists(Path.Combine(dir, "Cynodex.exe")) AndAlso Not p.HasExited
+					Threading.Thread.Sleep(10)
+				Loop
+				onceMoved(dir)
+			End If
 			If Not p.WaitForExit(60000) Then
 				p.Kill()
 				Assert.Fail("the updater did not end within 60 s")
@@ -127,6 +134,30 @@ Public Class UpdaterMissingFileTest
 		Assert.Equal({"Starting Cynodex update process ...",
 			"* Update file is missing",
 			"* File: " & dir & "\upd\Cynodex.exe",
+			"* Update process aborted",
+			"* Software update could not install new exe file (Cynodex.exe)",
+			"* Software update has failed, call 01632 960123 immediately"}, UpdaterRun.LogEntries(dir))
+		Assert.Equal("CynodexOld in " & dir & "/", File.ReadAllText(Path.Combine(dir, "started.txt")))
+		Directory.Delete(dir, True)
+	End Sub
+End Class
+
+' The update file cannot be moved into place (here it is gone by then): the installed one goes
+' back and is restarted.
+Public Class UpdaterMoveFailsTest
+	<Fact>
+	Public Sub MovesTheOldExeBackAndRestartsIt()
+		Dim dir = UpdaterRun.Run(True, Sub(d) File.Delete(Path.Combine(d, "upd", "Cynodex.exe")))
+		Assert.Equal("CynodexOld", UpdaterRun.AsmName(Path.Combine(dir, "Cynodex.exe")))
+		Assert.False(File.Exists(Path.Combine(dir, "upd", "Cynodex.old")))
+		Assert.Equal({"Starting Cynodex update process ...",
+			"New exe file (Cynodex.exe) prepared for exchange",
+			"Previous exe file (Cynodex.old) deleted",
+			"Existing exe file (Cynodex.exe) moved successfully",
+			"* Error in 'Cycle' routine while moving the new exe file",
+			"* File: " & dir & "\upd\Cynodex.exe",
+			"* New exe file could not be installed",
+			"* File: " & dir & "\Cynodex.exe",
 			"* Update process aborted",
 			"* Software update could not install new exe file (Cynodex.exe)",
 			"* Software update has failed, call 01632 960123 immediately"}, UpdaterRun.LogEntries(dir))

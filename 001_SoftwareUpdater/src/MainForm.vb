@@ -103,13 +103,18 @@ Public Class MainForm
 			LogThis("* Error in 'Cycle' routine while moving the new exe file")
 			LogThis("* File: " & m_NewExeFile)
 		End Try
-		' On failure here the previous file survives only as m_PreviousExeFile, and no program is
-		' started on close.
+		' On failure here the previous file is moved back, so that it is started on close.
 		If File.Exists(m_OldExeFile) = True Then
 			LogThis("New exe file successfully installed")
 		Else
 			LogThis("* New exe file could not be installed")
 			LogThis("* File: " & m_OldExeFile)
+			Try
+				File.Move(m_PreviousExeFile, m_OldExeFile)
+			Catch ex As Exception
+				LogThis("* Error in 'Cycle' routine while moving the previous exe file back")
+				LogThis("* File: " & m_PreviousExeFile)
+			End Try
 			LogThis("* Update process aborted")
 			Return False
 		End If
