@@ -107,6 +107,25 @@ Public Class CynodexTests
 		Assert.Contains("Error message: none at all", out)
 	End Sub
 
+	' C17: a caught exception is saved as an .err file, with the user's name, e-mail and ID.
+	<Fact>
+	Public Sub CaughtErrorIsSavedWithTheUserDetails()
+		For Each f In Directory.GetFiles(S.MyErrorFolder, "*.err")
+			File.Delete(f)
+		Next
+		Try
+			Throw New InvalidOperationException("none at all")
+		Catch ex As Exception When Globals.SendErrorMessage(ex)
+		Catch ex As Exception
+		End Try
+		Dim report = Assert.Single(Directory.GetFiles(S.MyErrorFolder, "*.err"))
+		Assert.Equal("none at all", New ErrorReporting().DeserialiseReport(report).ErrorMessage)
+		Dim saved = System.Text.Encoding.UTF8.GetString(File.ReadAllBytes(report))
+		For Each item In {"Cynodex Username: ", "Email address: ", "Cynodex User ID: "}
+			Assert.Contains(item, saved)
+		Next
+	End Sub
+
 	' C6: biorhythms from the date of birth as the user information screen stores it. 10000 days:
 	' Male (18+1)/23, Mind (4+1)/28, Intuition (6+1)/38, in per cent.
 	<Fact>
@@ -203,7 +222,20 @@ Public Class CynodexTests
 		Assert.Equal(1, PS.PeriodsRecorded)
 		Assert.Equal({edited}, Saved(S.MyDataFile))
 		Assert.Equal({edited}, Saved(S.MyBackUpDataFile))
+		' A save that fails once the data file is opened leaves the backup as it was.
+		Globals.MyMenses = New Unsaveable()
+		Assert.False(m.SerialiseMe())
+		Assert.Equal({edited}, Saved(S.MyBackUpDataFile))
+		Globals.MyMenses = m
 	End Sub
+
+	''' <summary>Not marked serializable, so writing it fails.</summary>
+	Private Class Unsaveable
+		Inherits Menses
+		Public Sub New()
+			MyBase.New(S.MyDataFile)
+		End Sub
+	End Class
 
 	' The records stay in date order (the averages and predictions rest on it), an edited one too.
 	<Fact>

@@ -341,6 +341,19 @@ Public Class ScreenTests
 			Assert.Equal("Are you sure you want to delete the selected period record?", Answer(Sub() ClickLink("lblDeletePeriod"), button))
 		Next
 		both(was)
+		' After that Yes, a question closed by its title bar answers nothing: no log is deleted.
+		Dim log = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "Cynodex", "Logs", "20200101.log")
+		File.WriteAllText(log, "old" & vbLf)
+		Ui(Sub()
+			   Show(Style.Logs)
+			   CType(Field(Main(), "cmbMain1"), ComboBox).SelectedIndex = 0
+		   End Sub)
+		Modal(Sub() Main().mnuDeleteLog.PerformClick(), Function()
+															If Not Main().MyDialog.Visible Then Return False
+															Main().MyDialog.Close()
+															Return True
+														End Function)
+		Assert.True(File.Exists(log))
 	End Sub
 
 	' C6: today's biorhythms from the date of birth, and one vote a day, logged.

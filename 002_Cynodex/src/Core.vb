@@ -164,7 +164,7 @@ Public Class ErrorReporting
     End Sub
 
     Public Function CreateErrorReport(ByVal Ex As Exception, ByVal ExtraInfo() As String, ByVal FolderPath As String) As Boolean
-        m_ErrorReport.ExtraInfo = ExtraInfo
+        m_ExtraInfo = ExtraInfo
         CreateErrorReport(Ex, FolderPath)
     End Function
     ''' <summary>
@@ -173,6 +173,7 @@ Public Class ErrorReporting
     ''' </summary>
     Public Function CreateErrorReport(ByVal Ex As Exception, ByVal FolderPath As String) As Boolean
         ' Sets variables in error report object
+        m_ErrorReport.ExtraInfo = m_ExtraInfo
         m_ErrorReport.MethodName = Ex.TargetSite.Name
         m_ErrorReport.ErrorMessage = Ex.Message
         m_ErrorReport.StackTrace = Ex.StackTrace.ToString
@@ -183,11 +184,11 @@ Public Class ErrorReporting
                    m_ErrorReport.ErrorMessage, vbOKOnly + vbCritical, "Whoops")
         End If
 
-        ' Day and month have no leading zeros. Two reports in the same second share one path,
-        ' and FileMode.Create keeps only the later one.
+        ' Two reports in the same second share one path, and FileMode.Create keeps only the
+        ' later one.
         Dim ErrorReportPath As String = FolderPath & "\" & _
                                         "Error Report " & _
-                                        Now.ToString("dMyyyyHHmmss") & ".err"
+                                        Now.ToString("ddMMyyyyHHmmss") & ".err"
 
         ' FileStream does not create missing folders, so the folder is created first.
         If Not Directory.Exists(Path.GetDirectoryName(ErrorReportPath)) Then

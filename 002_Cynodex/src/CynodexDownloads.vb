@@ -209,9 +209,9 @@ Public Class CynodexDownloads
         ' Check if Local URL has been set
         If m_LocalURL Like "?:\*" = False Then Exit Sub
 
-        ' Prefix Web URL with "www." and "http://"
+        ' Prefix Web URL with "www." and "https://"
         If m_WebURL.StartsWith("www.") = False Then m_WebURL = "www." + m_WebURL
-        If m_WebURL.StartsWith("http://") = False Then m_WebURL = "http://" + m_WebURL
+        If m_WebURL.StartsWith("https://") = False Then m_WebURL = "https://" + m_WebURL
 
         ' Create WebClient Object
         MyWebClient = New WebClient
@@ -236,9 +236,12 @@ Public Class CynodexDownloads
             Exit Sub
         End Try
 
-        ' Download Update file
+        ' Download Update file under a temporary name, given its own once complete, so a download
+        ' still running when the caller stops waiting is not taken for a finished one
+        Dim LocalFile As String = m_LocalURL
         Try
-            MyWebClient.DownloadFile(m_WebURL, m_LocalURL)
+            MyWebClient.DownloadFile(m_WebURL, LocalFile & ".part")
+            File.Move(LocalFile & ".part", LocalFile)
         Catch ex3
             RaiseEvent AddLogEntry("Could not download new Cynodex update file")
             RaiseEvent AddLogEntry("File: " + m_WebURL)

@@ -295,10 +295,11 @@ Public Class CynodexUpdates
 
         Try
 
-            Dim PageWebClient As New System.Net.WebClient
-            Dim PageWebStream As Stream = PageWebClient.OpenRead(URL)
-            Dim PageReadStream As New StreamReader(PageWebStream, Text.Encoding.UTF7, False)
-            TheWholePage = PageReadStream.ReadToEnd
+            Using PageWebClient As New System.Net.WebClient, _
+                  PageWebStream As Stream = PageWebClient.OpenRead(URL), _
+                  PageReadStream As New StreamReader(PageWebStream, Text.Encoding.UTF8, False)
+                TheWholePage = PageReadStream.ReadToEnd
+            End Using
 
             ' Strip out everything not between non HTML tags
             ThePage = Split(TheWholePage, "*")(1) ' First occurance

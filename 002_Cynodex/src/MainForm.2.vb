@@ -265,7 +265,7 @@ Partial Public Class MainForm
         ' the right.
         Me.BuildLabel(MyLabel, _
                    LabelName, _
-                   New Size(0, LabelWidth), _
+                   New Size(LabelWidth, 0), _
                    LabelLocation, _
                    MyColourLink, _
                    Color.Transparent, _

@@ -124,15 +124,16 @@ Public Class Menses
         Dim MyBloodEnd As Date
         Dim X As Integer
         Dim MyBloodStart As Date
-        Try
-            For X = 0 To UBound(tLine)
-                MyBloodStart = CDate(Mid(tLine(X), 7, 2) & "/" & Mid(tLine(X), 5, 2) & "/" & Mid(tLine(X), 1, 4))
-                MyBloodEnd = CDate(Mid(tLine(X), 15, 2) & "/" & Mid(tLine(X), 13, 2) & "/" & Mid(tLine(X), 9, 4))
+        ' Each line has its own Try, so a bad line is skipped and the rest still load.
+        For X = 0 To UBound(tLine)
+            Try
+                MyBloodStart = New Date(CInt(Mid(tLine(X), 1, 4)), CInt(Mid(tLine(X), 5, 2)), CInt(Mid(tLine(X), 7, 2)))
+                MyBloodEnd = New Date(CInt(Mid(tLine(X), 9, 4)), CInt(Mid(tLine(X), 13, 2)), CInt(Mid(tLine(X), 15, 2)))
                 AddPeriod(MyBloodStart, MyBloodEnd)
-            Next X
-        Catch ex As Exception When LogException(ex)
-        Catch ex As Exception
-        End Try
+            Catch ex As Exception When LogException(ex)
+            Catch ex As Exception
+            End Try
+        Next X
     End Sub
 
 #End Region
@@ -272,6 +273,7 @@ Public Class Menses
 #Region "Serialise Me..."
 
     Public Function SerialiseMe() As Boolean
+        Dim Saved As Boolean = False
         Try
             m_FilePath = My.Settings.MyDataFile
 
@@ -284,6 +286,7 @@ Public Class Menses
                 formatter.Serialize(FS, Globals.MyMenses)
             End Using
 
+            Saved = True
             Return True
 
         Catch ex As Exception When Globals.SendErrorMessage(ex)
@@ -291,12 +294,15 @@ Public Class Menses
         Catch ex As Exception
             Return False
         Finally
-            ' Update the backup file NOW...
-            If IO.File.Exists(My.Settings.MyBackUpDataFile) Then
-                FileSystem.Kill(My.Settings.MyBackUpDataFile)
-                Threading.Thread.Sleep(1000)
+            ' Update the backup file NOW, from a data file written in full only: after a failed
+            ' write the backup keeps the last good one
+            If Saved Then
+                If IO.File.Exists(My.Settings.MyBackUpDataFile) Then
+                    FileSystem.Kill(My.Settings.MyBackUpDataFile)
+                    Threading.Thread.Sleep(1000)
+                End If
+                IO.File.Copy(My.Settings.MyDataFile, My.Settings.MyBackUpDataFile)
             End If
-            IO.File.Copy(My.Settings.MyDataFile, My.Settings.MyBackUpDataFile)
         End Try
     End Function
 

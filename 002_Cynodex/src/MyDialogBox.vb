@@ -178,9 +178,10 @@ Public Class MyDialogBox
     ' PURPOSE : Set the Icon Type used in the form.
     '******************************************************************************************************************
     Private Sub SetIcon(ByVal MyIcon As DialogBoxIcons)
+        ' Shown again after a message with no icon. None hides it, the other cases set the image.
+        picIcon.Visible = True
         Select Case MyIcon
             Case DialogBoxIcons.None
-                ' Only None changes Visible. The other cases set just the image.
                 picIcon.Visible = False
             Case DialogBoxIcons.Information
                 picIcon.Image = My.Resources.DialogBoxInformation
@@ -200,6 +201,9 @@ Public Class MyDialogBox
     '*********************************************************************************************
     Private Sub SetForm(ByVal MyTitle As String)
 
+        ' No answer until a button gives one, so a dialog closed otherwise answers None.
+        m_CallingForm.DialogResult = DialogResult.None
+
         ' Set the DialogBox to be active.
         m_CallingForm.TopMost = False
         Me.TopMost = True
@@ -218,13 +222,18 @@ Public Class MyDialogBox
         Me.Width = Me.lblMessage.Left + Me.lblMessage.Width + 20
         ' For example, a two-line label at top 9 with height 26 gives 35. The icon bottom is 9 +
         ' 32 = 41, which is larger, so 41 is used. Adding 60 gives 101, and the minimum check
-        ' later raises this to 115.
+        ' then raises this to 115, before the position is worked out from it.
         Me.Height = Me.lblMessage.Top + Me.lblMessage.Height
         ' Make form tall enough to not touch icon
         If Me.Height < Me.picIcon.Top + Me.picIcon.Height Then
             Me.Height = Me.picIcon.Top + Me.picIcon.Height
         End If
         Me.Height += 60
+
+        ' Verify Minumum Size
+        If Me.Height < mMinimumHeight Then
+            Me.Height = mMinimumHeight
+        End If
 
         ' Set message Title
         Me.Text = MyTitle
@@ -256,11 +265,6 @@ Public Class MyDialogBox
                 Me.Top = m_CallingForm.Top + m_CallingForm.Height - Me.Height
                 Me.Left = m_CallingForm.Left + m_CallingForm.Width - Me.Width
         End Select
-
-        ' Verify Minumum Size
-        If Me.Height < mMinimumHeight Then
-            Me.Height = mMinimumHeight
-        End If
     End Sub
 
 

@@ -70,6 +70,7 @@ Public Class PersistantSettings
     ''' <summary>
     ''' Reads the settings file and overwrites each field whose key appears in it. Fields with no
     ''' line keep their current values, unknown lines are ignored, and lines may come in any order.
+    ''' Returns True when the file held settings to read.
     ''' </summary>
     Public Shared Function Load() As Boolean
         'Read File
@@ -153,6 +154,7 @@ Public Class PersistantSettings
                 End Try
             Next
         End If
+        Return Not str Is Nothing
     End Function
 
 

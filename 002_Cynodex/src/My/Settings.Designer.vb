@@ -148,7 +148,7 @@ Namespace My
         
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("http://www.updates.example/bin/versional.php?atom=")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://www.updates.example/bin/versional.php?atom=")>  _
         Public ReadOnly Property UpdatePage() As String
             Get
                 Return CType(Me("UpdatePage"),String)
