@@ -8,8 +8,9 @@ Usage: update_server.py PORT FOLDER CYNODEX_VERSION UPDATER_VERSION
                              (UserCount counts the version checks served so far);
   /bin/Cynodex.exe, /bin/SoftwareUpdater.exe  the files themselves, from FOLDER.
 It also answers requests in proxy form ("GET http://host/path"), so with http_proxy pointing
-here the download locations "www.localhost:PORT/bin/..." reach this server without DNS;
-it never forwards anything: any other path is 404.
+here the download locations "www.localhost:PORT/bin/..." reach this server without DNS when
+fetched over plain HTTP (the program fetches them over HTTPS, which this stand-in does not
+serve); it never forwards anything: any other path is 404.
 """
 import os
 import sys
