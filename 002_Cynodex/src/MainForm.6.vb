@@ -285,8 +285,6 @@ Partial Public Class MainForm
                 m_RecordToEdit = lstMain1.SelectedIndex
                 SetForm(MainFormStyles.Data_Entry)
             Case "lblDeletePeriod", "mnuDeletePeriod"
-                ' Cleared first, so closing the dialog by its title bar does not reuse an old Yes.
-                Me.DialogResult = Windows.Forms.DialogResult.None
                 MyDialog.ShowQuestionMessage("Are you sure you want to delete the selected period record?")
                 If DialogResult <> Windows.Forms.DialogResult.Yes Then Exit Sub
                 Globals.MyMenses.DeletePeriod(lstMain1.SelectedIndex)
