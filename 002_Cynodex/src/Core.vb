@@ -617,7 +617,7 @@ Friend Module Globals
                 .AppendLine()
                 .AppendLine("Last check " & IIf(My.PersistantSettings.LastUpdate = Today, _
                                                 "was today", _
-                                                UKDate(My.PersistantSettings.LastUpdate, DisplayStyles.FullDate).ToString).ToString)
+                                                UKDate(My.PersistantSettings.LastUpdate, DisplayStyles.FullDate)).ToString)
                 If (My.Settings.WAN) AndAlso (My.PersistantSettings.LastUpdate <> Today) Then
                     .AppendLine()
                     .AppendLine("Click to check now, see log for results")

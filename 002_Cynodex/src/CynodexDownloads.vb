@@ -20,7 +20,7 @@ Public Class CynodexDownloads
 
         ' Download Update for software updater
         DownloadSoftwareUpdater()
-        Return CBool(0)     ' Just to make sure that all paths return the same data type
+        Return False
     End Function
 
     Public Function DownloadUpdateFile() As Boolean
@@ -44,11 +44,11 @@ Public Class CynodexDownloads
         m_WebURL = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Version", "LatestLocation", "").ToString
 
         ' Check URL
-        If m_WebURL Like "www.?*" = False Then Return CBool(0)
+        If m_WebURL Like "www.?*" = False Then Return False
 
         ' Get Location of Cynodex Version update file
         m_LocalURL = m_CynodexUpdateFile
-        If m_LocalURL Like "?:\?*" = False Then Return CBool(0)
+        If m_LocalURL Like "?:\?*" = False Then Return False
 
         ' Attempt downloading of file
         Try
@@ -77,7 +77,6 @@ Public Class CynodexDownloads
         Dim Current As String
         Dim Latest As String
         Dim MyThread As Thread
-        Dim ex As Exception
 
         ' Check if update file already exists
         If File.Exists(m_CynodexUpdateFile) Then
@@ -137,7 +136,7 @@ Public Class CynodexDownloads
             MyThread = New Thread(AddressOf GetUpdateFile)
             MyThread.Start()
             MyThread.Join(60000)
-        Catch ex
+        Catch ex As Exception
             RaiseEvent AddLogEntry("  Error: " + ex.InnerException.ToString)
         Finally
             RaiseEvent AddLogEntry(IIf(File.Exists(m_CynodexUpdateFile) = True, "S", "Uns").ToString + "uccessfully downloaded new Cynodex application file")
@@ -150,12 +149,11 @@ Public Class CynodexDownloads
     Public Function DownloadUpdater() As Boolean
         ' Initialise Local Storage
         Dim MyThread As Thread
-        Dim ex As Exception
 
         ' Check if updater file already exists
         If File.Exists(m_SoftwareUpdaterFile) Then
             RaiseEvent AddLogEntry("Software updater file version is current")
-            Return CBool(1)
+            Return True
         End If
 
         ' Get Web URL for software updater file
@@ -165,7 +163,7 @@ Public Class CynodexDownloads
         If m_WebURL Like "www.?*" = False Then
             RaiseEvent AddLogEntry("Web URL for software updater file incorrect")
             RaiseEvent AddLogEntry("Web URL = " + m_WebURL)
-            Return CBool(0)
+            Return False
         End If
 
         ' Get local URL for software updater file
@@ -175,7 +173,7 @@ Public Class CynodexDownloads
         If m_LocalURL Like "?:\?*" = False Then
             RaiseEvent AddLogEntry("Local URL for software updater file incorrect")
             RaiseEvent AddLogEntry("Local URL = " + m_LocalURL)
-            Return CBool(0)
+            Return False
         End If
 
         ' Start downloading new version
@@ -184,9 +182,9 @@ Public Class CynodexDownloads
             MyThread = New Thread(AddressOf GetUpdateFile)
             MyThread.Start()
             MyThread.Join(60000)
-        Catch ex
+        Catch ex As Exception
             RaiseEvent AddLogEntry("  Error: " + ex.InnerException.ToString)
-            Return CBool(0)
+            Return False
         Finally
             RaiseEvent AddLogEntry(IIf(File.Exists(m_SoftwareUpdaterFile) = True, "S", "Uns").ToString + "uccessfully downloaded new uoftware updater file")
         End Try
@@ -199,9 +197,6 @@ Public Class CynodexDownloads
         ' Initialise Local Storage
         Dim MyWebClient As WebClient
         Dim Folder As String
-        Dim ex1 As Exception
-        Dim ex2 As Exception
-        Dim ex3 As Exception
 
         ' Check if Web URL has been set
         If m_WebURL = "" Then Exit Sub
@@ -220,7 +215,7 @@ Public Class CynodexDownloads
         Folder = Path.GetDirectoryName(m_LocalURL)
         Try
             If Directory.Exists(Folder) = False Then Directory.CreateDirectory(Folder)
-        Catch ex1
+        Catch ex As Exception
             RaiseEvent AddLogEntry("Could not create folder for new Cynodex update file")
             RaiseEvent AddLogEntry("Folder: " + Folder)
             Exit Sub
@@ -230,7 +225,7 @@ Public Class CynodexDownloads
         Try
             If File.Exists(m_LocalURL) = True Then Kill(m_LocalURL)
             If File.Exists(m_LocalURL) = True Then Exit Sub
-        Catch ex2
+        Catch ex As Exception
             RaiseEvent AddLogEntry("Could not delete old Cynodex update file")
             RaiseEvent AddLogEntry("File: " + m_LocalURL)
             Exit Sub
@@ -238,11 +233,10 @@ Public Class CynodexDownloads
 
         ' Download Update file under a temporary name, given its own once complete, so a download
         ' still running when the caller stops waiting is not taken for a finished one
-        Dim LocalFile As String = m_LocalURL
         Try
-            MyWebClient.DownloadFile(m_WebURL, LocalFile & ".part")
-            File.Move(LocalFile & ".part", LocalFile)
-        Catch ex3
+            MyWebClient.DownloadFile(m_WebURL, m_LocalURL & ".part")
+            File.Move(m_LocalURL & ".part", m_LocalURL)
+        Catch ex As Exception
             RaiseEvent AddLogEntry("Could not download new Cynodex update file")
             RaiseEvent AddLogEntry("File: " + m_WebURL)
         End Try

@@ -253,7 +253,7 @@ Public Class CynodexUpdates
         Else
             Try
                 Dim ActualVersion As String = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Contact Consultants\Cynodex\Version", "Latest", "").ToString
-                Dim Response As MsgBoxResult = MsgBox("Cynodex would like to update itself to the latest version (" & ActualVersion.ToString & ") which    " & vbCr & _
+                Dim Response As MsgBoxResult = MsgBox("Cynodex would like to update itself to the latest version (" & ActualVersion & ") which    " & vbCr & _
                                                                     "has already been downloaded to your PC. During the upgrade you may" & vbCr & _
                                                                     "receive security warnings from your PC, please dont worry, just allow" & vbCr & _
                                                                     "the updater (SoftwareUpdater.exe) to do its essential maintenance work." & vbCr & vbCr & "" & _

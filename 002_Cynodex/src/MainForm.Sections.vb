@@ -322,7 +322,7 @@ Partial Public Class MainForm
 
       ' This is called directly so the edit and delete state matches the list before any click.
       ' Its handler is attached afterwards.
-      PeriodListClicked("abcd", EventArgs.Empty)
+      PeriodListClicked(New Object, EventArgs.Empty)
 
       AddHandler lblMain1.Click, AddressOf ButtonsClicked
       AddHandler lblMain2.Click, AddressOf ButtonsClicked

@@ -453,20 +453,16 @@ Public Class Menses
         Dim EndDate As Date = DateAdd(DateInterval.Day, 42, StartDate)
         Dim LastPeriod As Date = LastPeriodEnd
 
-        Dim FertilePeriodDays As Integer = CInt(Math.Round(AverageBleedDuration))
         Dim TotalDaysToAdd As Decimal
-        Dim StartPeriodDays As Date
         Dim PredictionList As New List(Of Date)
 
         Dim DateToCheck As Date
 
         TotalDaysToAdd = AverageDryDuration - 15
-        StartPeriodDays = DateAdd(DateInterval.Day, TotalDaysToAdd, LastPeriod)
 
         Do While (DateAdd(DateInterval.Day, TotalDaysToAdd + 1, LastPeriod) < StartDate)
             TotalDaysToAdd += AverageBleedDuration
             TotalDaysToAdd += AverageDryDuration
-            StartPeriodDays = DateAdd(DateInterval.Day, TotalDaysToAdd, LastPeriod)
         Loop
 
         Do
