@@ -77,10 +77,10 @@ Public Class MainForm
 		End If
 		'	Move the existing exe file to .old
 		Try
-			Dim LcuFInfo As System.IO.FileInfo = New System.IO.FileInfo(m_OldExeFile)
+			Dim ExeFileInfo As System.IO.FileInfo = New System.IO.FileInfo(m_OldExeFile)
 			' MoveTo fails when the destination exists, which is why the .old file must be gone
 			' before this step.
-			LcuFInfo.MoveTo(m_PreviousExeFile)
+			ExeFileInfo.MoveTo(m_PreviousExeFile)
 			Threading.Thread.Sleep(1000)
 		Catch ex As Exception
 			LogThis("* Error in 'Cycle' routine while moving the existing exe file")
@@ -97,8 +97,8 @@ Public Class MainForm
 		End If
 		'	Move the new exe file into place
 		Try
-			Dim LcuFInfo As System.IO.FileInfo = New System.IO.FileInfo(m_NewExeFile)
-			LcuFInfo.MoveTo(m_OldExeFile)
+			Dim ExeFileInfo As System.IO.FileInfo = New System.IO.FileInfo(m_NewExeFile)
+			ExeFileInfo.MoveTo(m_OldExeFile)
 		Catch ex As Exception
 			LogThis("* Error in 'Cycle' routine while moving the new exe file")
 			LogThis("* File: " & m_NewExeFile)

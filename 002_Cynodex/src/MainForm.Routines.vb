@@ -105,15 +105,15 @@ Partial Public Class MainForm
     Private Sub GrowButton(ByVal MyLabel As Label, ByVal GrowBy As Integer, ByVal FinalText As String)
 
         'Declarations
-        Dim entertime As Integer
+        Dim FinalWidth As Integer
         Dim GrowthValue As Decimal
         Dim i As Integer
 
         'Initialisation
-        entertime = 120 + CInt(GrowBy / 100 * 275)
+        FinalWidth = 120 + CInt(GrowBy / 100 * 275)
         ' GrowBy is a percentage of a 275-pixel span added to a 120-pixel base. GrowBy 100 gives
         ' 395, so each of the 100 steps adds 3.95 pixels; GrowBy 0 ends at 120.
-        GrowthValue = entertime / 100
+        GrowthValue = FinalWidth / 100
 
 
         For i = 1 To 100

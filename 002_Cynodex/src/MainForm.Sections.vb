@@ -423,10 +423,10 @@ Partial Public Class MainForm
     If Show Then
 
       MainToolTips.SetToolTip(picFlower, " Back to Extras ")
-      Dim sInfo, sCommand As String
+      Dim sInfo, sCaptions As String
       Dim MyInfo As Microsoft.VisualBasic.Devices.ComputerInfo = My.Computer.Info
 
-      sCommand = "Operating System" & vbCrLf & _
+      sCaptions = "Operating System" & vbCrLf & _
                  "Platform" & vbCrLf & _
                  "Version" & vbCrLf & _
                  "Licence Number" & vbCrLf & _
@@ -436,7 +436,7 @@ Partial Public Class MainForm
                  "Total Virtual Memory" & vbCrLf & _
                  "Available Virtual Memory"
 
-      ' Each line here must stay in the same order as the captions in sCommand, because the two
+      ' Each line here must stay in the same order as the captions in sCaptions, because the two
       ' labels sit side by side. Memory is bytes / 1048576, and "#0,000" forces at least four
       ' digits: 8589934592 bytes gives "8,192 Mb", and 536870912 bytes gives "0,512 Mb".
       sInfo = MyInfo.OSFullName & vbCrLf & _
@@ -449,7 +449,7 @@ Partial Public Class MainForm
               (MyInfo.TotalVirtualMemory / 1048576).ToString("#0,000 \M\b") & vbCrLf & _
               (MyInfo.AvailableVirtualMemory / 1048576).ToString("#0,000 \M\b")
 
-      BuildInfoLabel(lblMain1, "lblSystemInfo", New Size(150, 130), New Point(12, 90), sCommand, ContentAlignment.TopRight, "")
+      BuildInfoLabel(lblMain1, "lblSystemInfo", New Size(150, 130), New Point(12, 90), sCaptions, ContentAlignment.TopRight, "")
       lblMain1.ForeColor = Globals.MyColourTitle
 
       BuildInfoLabel(lblMain2, "lblSystemInfo", New Size(250, 130), New Point(162, 90), sInfo, ContentAlignment.TopLeft, "")

@@ -406,7 +406,7 @@ Public Class Menses
 
         Dim EndDate As Date = DateAdd(DateInterval.Day, 42, StartDate)
         Dim LastPeriod As Date = LastPeriodStart
-        Dim NumOfFertilePeriodDays As Integer
+        Dim NumOfPeriodDays As Integer
         Dim TotalDaysToAdd As Decimal
         Dim StartPeriodDays As Date
         Dim PredictionList As List(Of Date)
@@ -419,7 +419,7 @@ Public Class Menses
         If (StartPeriodDays > EndDate) Then Return Nothing
 
         PredictionList = New List(Of Date)
-        NumOfFertilePeriodDays = CInt(Math.Round(AverageBleedDuration))
+        NumOfPeriodDays = CInt(Math.Round(AverageBleedDuration))
 
         If ((Now.Year = LastPeriod.Year) AndAlso (Now.Month = LastPeriod.Month)) Then
             Dim TempDates() As Date = Me.GetBloodDates(StartDate)
@@ -430,13 +430,13 @@ Public Class Menses
             End If
         End If
 
-        Do Until (DateAdd(DateInterval.Day, NumOfFertilePeriodDays - 1, StartPeriodDays) >= StartDate)
+        Do Until (DateAdd(DateInterval.Day, NumOfPeriodDays - 1, StartPeriodDays) >= StartDate)
             TotalDaysToAdd += AveragePeriodCycle
             StartPeriodDays = DateAdd(DateInterval.Day, TotalDaysToAdd, LastPeriod)
         Loop
 
         Do
-            For X = 0 To (NumOfFertilePeriodDays - 1)
+            For X = 0 To (NumOfPeriodDays - 1)
                 DateToCheck = DateAdd(DateInterval.Day, X, StartPeriodDays)
                 If (DateToCheck <= EndDate) Then PredictionList.Add(DateToCheck)
             Next X
