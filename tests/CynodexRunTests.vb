@@ -99,7 +99,7 @@ End Module
 ' Each run starts a program with windows: one at a time, so each finds its own.
 <Collection("Cynodex")>
 Public Class CynodexRunTests
-	' C1: from an empty HOME the first screen is the Disclaimer; the data folders, settings file,
+	' From an empty HOME the first screen is the Disclaimer; the data folders, settings file,
 	' log and the ID's four registry copies are written, and the next start keeps the ID.
 	<Fact>
 	Public Sub StartsOnTheDisclaimerAndKeepsItsID()
@@ -120,7 +120,7 @@ Public Class CynodexRunTests
 		Directory.Delete(dir, True)
 	End Sub
 
-	' C22: period data in the old format (yyyyMMddyyyyMMdd a line) is imported at start into the
+	' Period data in the old format (yyyyMMddyyyyMMdd a line) is imported at start into the
 	' data file and its backup, and the old file moved to Backup.
 	<Fact>
 	Public Sub ImportsOldFormatPeriodData()
@@ -137,7 +137,7 @@ Public Class CynodexRunTests
 		Directory.Delete(dir, True)
 	End Sub
 
-	' C16's end: an update waiting in upd\ is offered at start; accepted, Cynodex closes and starts
+	' An update waiting in upd\ is offered at start; accepted, Cynodex closes and starts
 	' SoftwareUpdater.exe from its folder, which puts the new Cynodex.exe in place and starts it.
 	<Fact>
 	Public Sub AcceptedUpdateStartsTheUpdaterOnClose()

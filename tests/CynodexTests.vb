@@ -37,7 +37,7 @@ Public Class CynodexTests
 			.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
 	End Function
 
-	' C13: the Logs screen lists the days oldest first, shows one, deletes an older one and
+	' The Logs screen lists the days oldest first, shows one, deletes an older one and
 	' erases today's (still in use).
 	<Fact>
 	Public Sub LogsListShowDeleteAndErase()
@@ -68,7 +68,7 @@ Public Class CynodexTests
 		Assert.Equal((kept & "," & UKToday).Split(","c), Globals.MyLog.GetLogList(Log.ListTypes.UKDateFormat))
 	End Sub
 
-	' C17/C11: a mail goes through the mail server the settings name; with none there, the
+	' A mail goes through the mail server the settings name; with none there, the
 	' error is raised and SendEmail answers False.
 	<Fact>
 	Public Sub EmailIsSentOrItsErrorRaised()
@@ -107,7 +107,7 @@ Public Class CynodexTests
 		Assert.Contains("Error message: none at all", out)
 	End Sub
 
-	' C17: a caught exception is saved as an .err file, with the user's name, e-mail and ID.
+	' A caught exception is saved as an .err file, with the user's name, e-mail and ID.
 	<Fact>
 	Public Sub CaughtErrorIsSavedWithTheUserDetails()
 		For Each f In Directory.GetFiles(S.MyErrorFolder, "*.err")
@@ -126,7 +126,7 @@ Public Class CynodexTests
 		Next
 	End Sub
 
-	' C6: biorhythms from the date of birth as the user information screen stores it. 10000 days:
+	' Biorhythms from the date of birth as the user information screen stores it. 10000 days:
 	' Male (18+1)/23, Mind (4+1)/28, Intuition (6+1)/38, in per cent.
 	<Fact>
 	Public Sub BiorhythmsFromTheBirthDate()
@@ -201,7 +201,7 @@ Public Class CynodexTests
 		End Using
 	End Function
 
-	' C5: each period record added, edited or deleted is saved to the data file, and to its backup.
+	' Each period record added, edited or deleted is saved to the data file, and to its backup.
 	<Fact>
 	Public Sub PeriodsAreSavedWithTheirBackup()
 		For Each f In {S.MyDataFile, S.MyBackUpDataFile}
@@ -247,7 +247,7 @@ Public Class CynodexTests
 		Assert.Equal({"1st Dec 2020 - 4th Dec 2020", "5th Jan 2021 - 9th Jan 2021"}, Globals.MyMenses.GetPeriodList())
 	End Sub
 
-	' C7, C8: for 28-day cycles of 5 days, the next periods come a cycle after the last start (one
+	' For 28-day cycles of 5 days, the next periods come a cycle after the last start (one
 	' on the grid's first cell too) and the fertile days exactly a cycle apart; a prediction that
 	' begins before the grid's first cell still shows its later days on it.
 	<Fact>
@@ -274,7 +274,7 @@ Public Class CynodexTests
 		Assert.Equal("01/03 28/03 29/03", shaded(#3/1/2027#, Menses.PredictionTypes.Fertility))
 	End Sub
 
-	' C16: the daily check reads the version page into the registry and the settings.
+	' The daily check reads the version page into the registry and the settings.
 	<Fact>
 	Public Sub UpdateCheckStoresTheVersionPage()
 		Dim bin = Path.Combine(UpdaterRun.Root(), "bin")

@@ -239,7 +239,7 @@ Public Class ScreenTests
 		Hide()
 	End Sub
 
-	' C4: every section from the main menu's links, and the flower back each time.
+	' Every section from the main menu's links, and the flower back each time.
 	<Fact>
 	Public Sub MainMenuOpensEverySectionAndTheFlowerLeadsBack()
 		SetPeriods(Starts(3))
@@ -266,7 +266,7 @@ Public Class ScreenTests
 		   End Sub, 120000)
 	End Sub
 
-	' C4 branch: with fewer than two periods the Periods link has no hand and does nothing.
+	' With fewer than two periods the Periods link has no hand and does nothing.
 	<Fact>
 	Public Sub WithOnePeriodThePeriodsLinkDoesNothing()
 		SetPeriods(Starts(1))
@@ -277,7 +277,7 @@ Public Class ScreenTests
 		   End Sub)
 	End Sub
 
-	' C3: each first-visit screen once; its flower leads on to the section, which then opens at once.
+	' Each first-visit screen once; its flower leads on to the section, which then opens at once.
 	<Fact>
 	Public Sub FirstVisitsShowTheirInfoScreenOnce()
 		SetPeriods(Starts(3))
@@ -297,7 +297,7 @@ Public Class ScreenTests
 		Assert.Subset(New HashSet(Of String)(SettingsLines()), New HashSet(Of String)({"FirstMain=True", "FirstBiorhythm=True", "FirstPeriods=True", "FirstFertility=True", "FirstUserInformation=True"}))
 	End Sub
 
-	' C5: a period added, edited (list menu) and deleted (asked first) on the Data Entry calendar,
+	' A period added, edited (list menu) and deleted (asked first) on the Data Entry calendar,
 	' each change saved to the data file and its backup.
 	<Fact>
 	Public Sub PeriodsAreAddedEditedAndDeleted()
@@ -356,7 +356,7 @@ Public Class ScreenTests
 		Assert.True(File.Exists(log))
 	End Sub
 
-	' C6: today's biorhythms from the date of birth, and one vote a day, logged.
+	' Today's biorhythms from the date of birth, and one vote a day, logged.
 	<Fact>
 	Public Sub BiorhythmsFromTheBirthDateTakeOneVoteADay()
 		My.Computer.Registry.SetValue(UserKey, "DateOfBirth", Today.AddDays(-10000).ToString("dd/MM/yyyy"))
@@ -374,7 +374,7 @@ Public Class ScreenTests
 		Assert.Contains("Biorhythm prediction voted accurate: Mind (18%)  Male (83%)  Intuition (18%)  Average (40%)", TodaysLog())
 	End Sub
 
-	' C9: the report previewed (its document's pages hold whole entries while they fit, the same at
+	' The report previewed (its document's pages hold whole entries while they fit, the same at
 	' each printing) and printed through the print dialog (a PDF of those pages from cups-pdf).
 	<Fact>
 	Public Sub ReportPreviewsAndPrints()
@@ -420,7 +420,7 @@ Public Class ScreenTests
 		File.Delete(pdf)
 	End Sub
 
-	' C7, C8: each prediction calendar paints its own predictions, month by month.
+	' Each prediction calendar paints its own predictions, month by month.
 	<Fact>
 	Public Sub PredictionCalendarsPaintTheirPredictions()
 		SetPeriods(Starts(3))
@@ -457,7 +457,7 @@ Public Class ScreenTests
 		Assert.True(colours.Count > 2, "no border or text drawn")
 	End Sub
 
-	' C12: the Options check boxes saved as they are clicked, the log number when leaving.
+	' The Options check boxes saved as they are clicked, the log number when leaving.
 	<Fact>
 	Public Sub OptionsAreSaved()
 		PS.AllowDataCollection = False : PS.ShowCalendarBorder = False : PS.LogsToKeep = -1
@@ -478,7 +478,7 @@ Public Class ScreenTests
 		Assert.Contains("LogsToKeep=7", SettingsLines())
 	End Sub
 
-	' C11: each entry stored as it is typed, the registration offered, and a wrong unlock code
+	' Each entry stored as it is typed, the registration offered, and a wrong unlock code
 	' leaves the copy unregistered.
 	<Fact>
 	Public Sub RegistrationStoresInputAndRefusesAWrongUnlockCode()
@@ -506,7 +506,7 @@ Public Class ScreenTests
 			My.Computer.Registry.GetValue(UserKey, "EmailAddress", ""), My.Computer.Registry.GetValue(LicenceKey, "Key", ""), My.Computer.Registry.GetValue(LicenceKey, "Unlock", "")})
 	End Sub
 
-	' C2, C3, C14: the user menu opens on Options only; each reset is saved at once.
+	' The user menu opens on Options only; each reset is saved at once.
 	<Fact>
 	Public Sub UserMenuResetsAreSaved()
 		PS.LastUpdate = Today : PS.LastUpdateOffered = Today
@@ -528,7 +528,7 @@ Public Class ScreenTests
 		   End Sub)
 	End Sub
 
-	' C2: the disclaimer's flower is its tick box: saved, and the main menu follows.
+	' The disclaimer's flower is its tick box: saved, and the main menu follows.
 	<Fact>
 	Public Sub DisclaimerFlowerAcceptsAndShowsTheMainMenu()
 		PS.DisclaimerRead = False
@@ -542,7 +542,7 @@ Public Class ScreenTests
 		Assert.Contains("DisclaimerRead=True", SettingsLines())
 	End Sub
 
-	' C23: the flower on the main menu saves and quits (the next test gets a new window).
+	' The flower on the main menu saves and quits (the next test gets a new window).
 	<Fact>
 	Public Sub ExitFlowerSavesAndCloses()
 		SetPeriods(Starts(2))

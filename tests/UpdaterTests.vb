@@ -166,7 +166,7 @@ Public Class UpdaterMoveFailsTest
 	End Sub
 End Class
 
-' U2: Mono never raises SystemEvents.SessionEnding/SessionEnded, so the handlers are called directly.
+' Mono never raises SystemEvents.SessionEnding/SessionEnded, so the handlers are called directly.
 Public Class UpdaterSessionEndTest
 	<Fact>
 	Public Sub HandlersWriteTheReason()
