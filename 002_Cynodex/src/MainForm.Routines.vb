@@ -9,13 +9,6 @@ Partial Public Class MainForm
 
     Inherits System.Windows.Forms.Form
 
-#Region "CONSTRUCTION AND VARIABLES"
-
-#End Region
-
-#Region "BUTTON EVENT METHODS"
-#End Region
-
 #Region "HANDLE BLOCK EVENT METHODS"
 
     Private Sub DownloadUpgrade(ByVal sender As Object, ByVal e As System.EventArgs)
