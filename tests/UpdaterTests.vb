@@ -104,6 +104,20 @@ Friend Module UpdaterRun
 	Friend Function AsmName(file As String) As String
 		Return AssemblyName.GetAssemblyName(file).Name
 	End Function
+
+	''' <summary>
+	''' An aborted update: the old Cynodex.exe in place and restarted from its own folder, no .old
+	''' left, and the log holding <paramref name="steps"/> and then the abort.
+	''' </summary>
+	Friend Sub AssertOldRestarted(dir As String, ParamArray steps() As String)
+		Assert.Equal("CynodexOld", AsmName(Path.Combine(dir, "Cynodex.exe")))
+		Assert.False(File.Exists(Path.Combine(dir, "upd", "Cynodex.old")))
+		Assert.Equal(steps.Concat({"* Update process aborted",
+			"* Software update could not install new exe file (Cynodex.exe)",
+			"* Software update has failed, call 01632 960123 immediately"}).ToArray(), LogEntries(dir))
+		Assert.Equal("CynodexOld in " & dir & "/", File.ReadAllText(Path.Combine(dir, "started.txt")))
+		Directory.Delete(dir, True)
+	End Sub
 End Module
 
 ' The two runs sit in separate classes so that xunit runs them side by side.
@@ -129,16 +143,9 @@ Public Class UpdaterMissingFileTest
 	<Fact>
 	Public Sub AbortsAndRestartsTheOldExe()
 		Dim dir = UpdaterRun.Run(False)
-		Assert.Equal("CynodexOld", UpdaterRun.AsmName(Path.Combine(dir, "Cynodex.exe")))
-		Assert.False(File.Exists(Path.Combine(dir, "upd", "Cynodex.old")))
-		Assert.Equal({"Starting Cynodex update process ...",
+		UpdaterRun.AssertOldRestarted(dir, "Starting Cynodex update process ...",
 			"* Update file is missing",
-			"* File: " & dir & "\upd\Cynodex.exe",
-			"* Update process aborted",
-			"* Software update could not install new exe file (Cynodex.exe)",
-			"* Software update has failed, call 01632 960123 immediately"}, UpdaterRun.LogEntries(dir))
-		Assert.Equal("CynodexOld in " & dir & "/", File.ReadAllText(Path.Combine(dir, "started.txt")))
-		Directory.Delete(dir, True)
+			"* File: " & dir & "\upd\Cynodex.exe")
 	End Sub
 End Class
 
@@ -148,21 +155,14 @@ Public Class UpdaterMoveFailsTest
 	<Fact>
 	Public Sub MovesTheOldExeBackAndRestartsIt()
 		Dim dir = UpdaterRun.Run(True, Sub(d) File.Delete(Path.Combine(d, "upd", "Cynodex.exe")))
-		Assert.Equal("CynodexOld", UpdaterRun.AsmName(Path.Combine(dir, "Cynodex.exe")))
-		Assert.False(File.Exists(Path.Combine(dir, "upd", "Cynodex.old")))
-		Assert.Equal({"Starting Cynodex update process ...",
+		UpdaterRun.AssertOldRestarted(dir, "Starting Cynodex update process ...",
 			"New exe file (Cynodex.exe) prepared for exchange",
 			"Previous exe file (Cynodex.old) deleted",
 			"Existing exe file (Cynodex.exe) moved successfully",
 			"* Error in 'Cycle' routine while moving the new exe file",
 			"* File: " & dir & "\upd\Cynodex.exe",
 			"* New exe file could not be installed",
-			"* File: " & dir & "\Cynodex.exe",
-			"* Update process aborted",
-			"* Software update could not install new exe file (Cynodex.exe)",
-			"* Software update has failed, call 01632 960123 immediately"}, UpdaterRun.LogEntries(dir))
-		Assert.Equal("CynodexOld in " & dir & "/", File.ReadAllText(Path.Combine(dir, "started.txt")))
-		Directory.Delete(dir, True)
+			"* File: " & dir & "\Cynodex.exe")
 	End Sub
 End Class
 
